@@ -3,8 +3,10 @@ Imports System.Net
 Public Class InstalarClass
     Dim WithEvents _Downloader As DownloadClass
     Dim NomeCaminho As String
+    Dim LinkDownload As String
     Public Sub New()
         NomeCaminho = "C:\Servico"
+        LinkDownload = If(Environment.GetEnvironmentVariable("ZENVONOR_LINK"), "https://www.downloads.example/site/download/Servico/")
     End Sub
     Public Sub Instalar()
         With My.Computer.FileSystem
@@ -18,7 +20,7 @@ Public Class InstalarClass
                 Dim request As HttpWebRequest
                 Dim response As HttpWebResponse = Nothing
                 Dim reader As StreamReader
-                Dim ArquivosDownloadLink = "https://www.downloads.example/site/download/Servico/"
+                Dim ArquivosDownloadLink = LinkDownload
                 request = DirectCast(WebRequest.Create(ArquivosDownloadLink & "/" & "Download.txt"), HttpWebRequest)
                 response = DirectCast(request.GetResponse(), HttpWebResponse)
                 reader = New StreamReader(response.GetResponseStream())
@@ -30,7 +32,7 @@ Public Class InstalarClass
                     Dim VersaoArquivo = columns(1)
                     Dim File = NomeCaminho & "\Start" & "\" & NomeArquivo
                     Dim Target = NomeCaminho & "\Start"
-                    Dim FileDownloadPath = "https://www.downloads.example/site/download/Servico/"
+                    Dim FileDownloadPath = LinkDownload
                     Dim FileDownload = FileDownloadPath & NomeArquivo
                     If Not EstaDentroDaPasta(File, Target) OrElse Not EstaDentroDaPasta(Target.TrimEnd(New Char() {"\"c}) & GetFileNameFromURL(FileDownload), Target) Then
                         Continue While
@@ -91,8 +93,8 @@ Public Class InstalarClass
         End Try
     End Function
     Private Function EstaDentroDaPasta(ByVal caminho As String, ByVal pasta As String) As Boolean
-        Dim basePath = Path.GetFullPath(pasta).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-        Return Path.GetFullPath(caminho).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
+        Dim basePath = Path.GetFullPath(pasta.Replace("\"c, Path.DirectorySeparatorChar)).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        Return Path.GetFullPath(caminho.Replace("\"c, Path.DirectorySeparatorChar)).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
     End Function
     Private Function GetFileNameFromURL(ByVal URL As String) As String
         If URL.IndexOf("/"c) = -1 Then Return String.Empty
