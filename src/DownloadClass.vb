@@ -27,6 +27,6 @@ Public Class DownloadClass
             dSize /= 1024
             i += 1
         End While
-        Return If(i = 0, Size & " bytes", dSize.ToString("0.00") & " " & sizes(i))
+        Return dSize.ToString(If(i = 0, "0", "0.00")) & " " & sizes(i)
     End Function
 End Class
