@@ -7,9 +7,8 @@ Public Class DownloadClass
             RaiseEvent FileDownloadSizeObtained(response.ContentLength)
             Dim buffer(65535) As Byte
             Dim iTotal As Long = 0
-            Dim iRead = 0
             Using stream = response.GetResponseStream()
-                iRead = stream.Read(buffer, 0, buffer.Length)
+                Dim iRead = stream.Read(buffer, 0, buffer.Length)
                 While iRead > 0
                     FS.Write(buffer, 0, iRead)
                     iTotal += iRead

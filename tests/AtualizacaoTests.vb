@@ -18,7 +18,7 @@ Public Class AtualizacaoTests
         livre.Start()
         Dim porta = CType(livre.LocalEndpoint, Net.IPEndPoint).Port
         livre.Stop()
-        Dim info As New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(Path.GetDirectoryName(Programa), "servidor.sh"), publicado, porta))
+        Dim info As New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "servidor.sh"), publicado, porta))
         info.UseShellExecute = False
         info.RedirectStandardError = True
         Servidor = Process.Start(info)
@@ -61,8 +61,8 @@ Public Class AtualizacaoTests
     <Fact>
     Public Sub Instalar_baixa_o_que_falta_ou_esta_desatualizado_e_grava_o_bat()
         Dim novo = Aleatorio(300000)
-        Dim servidor = Aleatorio(100)
-        Publicar("Novo.txt|1.0" & vbLf & "Atual.dll|1.0.0.0" & vbLf & "Velho.dll|2.0.0.0", "Novo.txt", novo, "Atual.dll", servidor, "Velho.dll", servidor)
+        Dim remoto = Aleatorio(100)
+        Publicar("Novo.txt|1.0" & vbLf & "Atual.dll|1.0.0.0" & vbLf & "Velho.dll|2.0.0.0", "Novo.txt", novo, "Atual.dll", remoto, "Velho.dll", remoto)
         Directory.CreateDirectory(Path.Combine(Pasta, "C:\Servico\Start"))
         File.Copy(Programa, Local("Atual.dll"))
         File.Copy(Programa, Local("Velho.dll"))
@@ -72,7 +72,7 @@ Public Class AtualizacaoTests
 
         Assert.Equal(novo, File.ReadAllBytes(Local("Novo.txt")))
         Assert.Equal(File.ReadAllBytes(Programa), File.ReadAllBytes(Local("Atual.dll")))
-        Assert.Equal(servidor, File.ReadAllBytes(Local("Velho.dll")))
+        Assert.Equal(remoto, File.ReadAllBytes(Local("Velho.dll")))
         Assert.StartsWith("@echo off", File.ReadAllText(Local("Setup 64Bit Exe como administrador.bat")))
         Assert.Matches("^.+ de .+ baixando$", Global.ZenvoNor.My.MyProject.Forms.UpdateForm.lblProgress.Text)
     End Sub
