@@ -28,6 +28,7 @@ Public Class InstalarClass
                 While reader.Peek() >= 0
                     line = reader.ReadLine()
                     Dim columns = line.Split(New Char() {"|"c})
+                    If columns.Length < 2 Then Continue While
                     Dim NomeArquivo = columns(0)
                     Dim VersaoArquivo = columns(1)
                     Dim File = NomeCaminho & "\Start" & "\" & NomeArquivo
@@ -56,6 +57,8 @@ Public Class InstalarClass
                         _Downloader.DownloadFileWithProgress(FileDownload, Target.TrimEnd(New Char() {"\"c}) & GetFileNameFromURL(FileDownload))
                     End If
                 End While
+                reader.Close()
+                response.Close()
                 If .FileExists(NomeCaminho & "\Start\Setup 64Bit Exe como administrador.bat") Then
                     .DeleteFile(NomeCaminho & "\Start\Setup 64Bit Exe como administrador.bat")
                 End If

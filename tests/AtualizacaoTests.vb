@@ -62,7 +62,7 @@ Public Class AtualizacaoTests
     Public Sub Instalar_baixa_o_que_falta_ou_esta_desatualizado_e_grava_o_bat()
         Dim novo = Aleatorio(300000)
         Dim remoto = Aleatorio(100)
-        Publicar("Novo.txt|1.0" & vbLf & "Atual.dll|1.0.0.0" & vbLf & "Velho.dll|2.0.0.0", "Novo.txt", novo, "Atual.dll", remoto, "Velho.dll", remoto)
+        Publicar("Novo.txt|1.0" & vbLf & "Leiame" & vbLf & "Atual.dll|1.0.0.0" & vbLf & "Velho.dll|2.0.0.0" & vbLf & vbLf, "Novo.txt", novo, "Atual.dll", remoto, "Velho.dll", remoto)
         Directory.CreateDirectory(Path.Combine(Pasta, "C:\Servico\Start"))
         File.Copy(Programa, Local("Atual.dll"))
         File.Copy(Programa, Local("Velho.dll"))
