@@ -20,8 +20,7 @@ Public Class InstalarClass
                 Dim request As HttpWebRequest
                 Dim response As HttpWebResponse = Nothing
                 Dim reader As StreamReader
-                Dim ArquivosDownloadLink = LinkDownload
-                request = DirectCast(WebRequest.Create(ArquivosDownloadLink & "/" & "Download.txt"), HttpWebRequest)
+                request = DirectCast(WebRequest.Create(LinkDownload & "/" & "Download.txt"), HttpWebRequest)
                 response = DirectCast(request.GetResponse(), HttpWebResponse)
                 reader = New StreamReader(response.GetResponseStream())
                 Dim line As String
@@ -33,8 +32,7 @@ Public Class InstalarClass
                     Dim VersaoArquivo = columns(1)
                     Dim File = NomeCaminho & "\Start" & "\" & NomeArquivo
                     Dim Target = NomeCaminho & "\Start"
-                    Dim FileDownloadPath = LinkDownload
-                    Dim FileDownload = FileDownloadPath & NomeArquivo
+                    Dim FileDownload = LinkDownload & NomeArquivo
                     If Not EstaDentroDaPasta(File, Target) OrElse Not EstaDentroDaPasta(Target.TrimEnd(New Char() {"\"c}) & GetFileNameFromURL(FileDownload), Target) Then
                         Continue While
                     End If
